@@ -8,7 +8,7 @@ Imports Passwordstate
 Partial Class hosts_hostdiscovery
     Inherits System.Web.UI.Page
 
-    Public Sub New()
+    Private Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         AddHandler RadGrid1.ItemDataBound, AddressOf RadGrid1_ItemDataBound
     End Sub
 
@@ -153,6 +153,28 @@ Partial Class hosts_hostdiscovery
                 RadGrid1.Rebind()
 
         End Select
+
+    End Sub
+
+    Protected Sub RadGrid1_ItemDataBound(ByVal sender As Object, ByVal e As GridItemEventArgs)
+
+        If TypeOf e.Item Is GridDataItem Then
+
+            Dim item As GridDataItem = e.Item
+            Dim menu As RadMenu = item.FindControl("RadMenu1")
+            Dim value As String = String.Join(ChrW(191), item.GetDataKeyValue("DiscoveryJobID"), item.GetDataKeyValue("JobName"), item.GetDataKeyValue("Enabled"), item.GetDataKeyValue("PermissionCount"), item.GetDataKeyValue("SiteID"))
+
+            For Each menuItem As RadMenuItem In menu.Items(0).Items
+                menuItem.Value = value
+            Next
+
+            If item.GetDataKeyValue("PermissionCount") = 0 Then
+                item.FindControl("PermissionsImage").Visible = True
+                DisableLinkButton(item.FindControl("LinkButton1"))
+                menu.Enabled = False
+            End If
+
+        End If
 
     End Sub
 
