@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="hostdiscovery.aspx.vb" Inherits="hosts_hostdiscovery" ViewStateEncryptionMode="Always" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="hostdiscovery.aspx.vb" Inherits="hosts_hostdiscovery" ViewStateEncryptionMode="Always" %>
 
 
 <!DOCTYPE html>
