@@ -53,14 +53,13 @@ function radComboBoxChanging(box, handler) {
         End Sub
     End Module
 
-    <ParseChildren(True), PersistChildren(False)>
+    <ParseChildren(True)>
     Public Class RadMenu
         Inherits WebControl
         Implements IPostBackEventHandler
 
         Public Event ItemClick(sender As Object, e As RadMenuEventArgs)
         Public Property OnClientItemClicking As String
-        <PersistenceMode(PersistenceMode.InnerProperty)>
         Public ReadOnly Property Items As New List(Of RadMenuItem)
 
         Public Sub New()
@@ -130,14 +129,12 @@ function radComboBoxChanging(box, handler) {
         End Sub
     End Class
 
-    <ParseChildren(True)>
     Public Class RadMenuItem
         Inherits AttributeHolder
         Public Property Text As String
         Public Property Value As String
         Public Property ImageUrl As String
         Public Property PostBack As Boolean = True
-        <PersistenceMode(PersistenceMode.InnerProperty)>
         Public ReadOnly Property Items As New List(Of RadMenuItem)
     End Class
 
@@ -146,7 +143,7 @@ function radComboBoxChanging(box, handler) {
         Public Property Item As RadMenuItem
     End Class
 
-    <ParseChildren(True), PersistChildren(False)>
+    <ParseChildren(True)>
     Public Class RadComboBox
         Inherits WebControl
         Implements IPostBackDataHandler
@@ -154,7 +151,6 @@ function radComboBoxChanging(box, handler) {
         Public Event SelectedIndexChanged(sender As Object, e As RadComboBoxSelectedIndexChangedEventArgs)
         Public Property AutoPostBack As Boolean
         Public Property OnClientSelectedIndexChanging As String
-        <PersistenceMode(PersistenceMode.InnerProperty)>
         Public ReadOnly Property Items As New List(Of RadComboBoxItem)
 
         Public Sub New()
@@ -229,17 +225,15 @@ function radComboBoxChanging(box, handler) {
         Inherits ScriptManager
     End Class
 
-    <ParseChildren(True), PersistChildren(False)>
+    <ParseChildren(True)>
     Public Class RadAjaxManager
         Inherits Control
         Public Property AsyncPostBackTimeout As Integer
-        <PersistenceMode(PersistenceMode.InnerProperty)>
         Public ReadOnly Property AjaxSettings As New List(Of AjaxSetting)
     End Class
 
     Public Class AjaxSetting
         Public Property AjaxControlID As String
-        <PersistenceMode(PersistenceMode.InnerProperty)>
         Public ReadOnly Property UpdatedControls As New List(Of AjaxUpdatedControl)
     End Class
 

@@ -117,7 +117,6 @@ Namespace Telerik.Web.UI
 
         Public Property AllowFilteringByColumn As Boolean
 
-        <PersistenceMode(PersistenceMode.InnerProperty)>
         Public ReadOnly Property Columns As DataControlFieldCollection
             Get
                 Return owner.Columns
