@@ -15,6 +15,7 @@ dotnet build src/App.vbproj -nologo -v q
 [ -f "$SITE/App_Data/hosts.db" ] || sqlite3 "$SITE/App_Data/hosts.db" < src/App_Data/schema.sql
 mkdir -p "$RUN"
 cat > "$RUN/nginx.conf" <<CONF
+user $(id -un);
 pid $RUN/nginx.pid;
 error_log $RUN/nginx.log;
 events {}
