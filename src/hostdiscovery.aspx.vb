@@ -62,8 +62,7 @@ Partial Class hosts_hostdiscovery
         Session("HostPermissions") = "False"
         Session("RemoteSessionCredentialsPermissions") = "False"
 
-        Dim dt As New DataTable
-        dt = FeaturePermission.QueryAllFeaturesAccess()
+        Dim dt As DataTable = FeaturePermission.QueryAllFeaturesAccess()
 
         For Each row As DataRow In dt.Rows
 
@@ -114,14 +113,14 @@ Partial Class hosts_hostdiscovery
 
         GridActionsComboBox.SelectedValue = "Grid Layout Actions..."
 
-        Dim sb As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", sb.ToString, True)
+        Dim script As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
 
     End Sub
 
     Protected Sub RadMenu1_ItemClick(ByVal sender As Object, ByVal e As Telerik.Web.UI.RadMenuEventArgs)
 
-        Dim args As Array = e.Item.Value.ToString.Split(New Char() {ChrW(191)})
+        Dim args As Array = e.Item.Value.Split(New Char() {ChrW(191)})
         Dim theParamString As String
         Dim redirectUrl As String
 
