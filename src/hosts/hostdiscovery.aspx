@@ -122,7 +122,7 @@
 
                         <telerik:GridTemplateColumn UniqueName="JobName" DataField="JobName" SortExpression="JobName" HeaderText="Job Name" HeaderStyle-HorizontalAlign="Left" ItemStyle-HorizontalAlign="Left">
                             <ItemTemplate>
-            <asp:LinkButton ID="LinkButton1" runat="server" CssClass="GridHyperlink" CommandName="EditDiscoveryJob" CommandArgument='<%#Convert.ToString(String.Format("{0}¿{1}", Eval("DiscoveryJobID"), HttpUtility.HtmlEncode(Eval("JobType"))))%>'><%#HttpUtility.HtmlEncode(Eval("JobName"))%></asp:LinkButton>
+            <asp:LinkButton ID="LinkButton1" runat="server" CssClass="GridHyperlink" CommandName="EditDiscoveryJob" CommandArgument='<%#String.Format("{0}¿{1}", Eval("DiscoveryJobID"), HttpUtility.HtmlEncode(Eval("JobType")))%>'><%#HttpUtility.HtmlEncode(Eval("JobName"))%></asp:LinkButton>
             <asp:Image runat="server" ID="PermissionsImage" BorderWidth="0" ImageUrl="~/images/black-alert-16.png" Visible="false" ToolTip="You do not have permissions to view or administer settings and permissions for this Discovery Job." Style="vertical-align: middle;"/>
             </ItemTemplate>
                         </telerik:GridTemplateColumn>
